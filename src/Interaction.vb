@@ -84,6 +84,23 @@ Partial Friend Class Interaction
     End Sub
 #End Region
 
+#Region "Start and Stop"
+    '========================================================================================
+    ' Joins the interaction's events to their handlers
+    Private Sub InitializeSelectInteraction()
+        AddHandler m_InteractionEvents.SelectEvents.OnSelect, AddressOf SelectEvents_OnSelect
+        AddHandler m_InteractionEvents.OnTerminate, AddressOf InteractionEvents_OnTerminate
+    End Sub
+
+    Public Sub Start()
+        m_InteractionEvents.Start()
+    End Sub
+
+    Public Sub [Stop]()
+        m_InteractionEvents.Stop()
+    End Sub
+#End Region
+
 #Region "Inventor Interaction Event Handlers"
     '========================================================================================
     ' Interaction Event Handlers

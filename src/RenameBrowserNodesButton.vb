@@ -177,7 +177,7 @@ Class RenameBrowserNodesButton
                             If m_BrowserTypeForm.cboBrowserType.Text = "Filename" Then
                                 ' Keeps the last path segment, extension included. For example,
                                 ' "C:\w\Bracket.ipt" at index 2 becomes "Bracket.ipt:2".
-                                Dim arr() As String = Split(CompDocument.FullFileName, "\")
+                                Dim arr() As String = Split(CompDocument.FullFileName, IO.Path.DirectorySeparatorChar)
                                 CompOccurrence.Name = arr(UBound(arr)) & ":" & lOccurIndex
                             End If
                             ' Any other combo text renames nothing, but nested occurrences are

@@ -40,7 +40,7 @@ Class SaveAndReplaceComponentButton
             ' Builds the suggested name by inserting " copy" before the extension. For example,
             ' "Bracket.ipt" becomes "Bracket copy.ipt". A file name with no dot makes Substring
             ' throw, ending in the generic failure message.
-            Dim arr() As String = Split(CompDocument.FullFileName, "\")
+            Dim arr() As String = Split(CompDocument.FullFileName, IO.Path.DirectorySeparatorChar)
             DefName = arr(UBound(arr)).Substring(0,
                                       arr(UBound(arr)).LastIndexOf("."))
             DefName += " copy"

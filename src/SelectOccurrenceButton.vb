@@ -7,6 +7,25 @@ Partial Friend MustInherit Class SelectOccurrenceButton
     Protected m_CancelCmd As ButtonDefinition
     Protected m_SelectedOccurrence As ComponentOccurrence
     Dim m_UserInputEvents As UserInputEvents
+    Private WithEvents m_Interaction As Interaction
+
+    Public Sub New(ByVal DisplayName As String,
+                   ByVal InternalName As String,
+                   ByVal CommandType As CommandTypesEnum,
+                   ByVal ClientId As String,
+                   Optional ByVal Description As String = "",
+                   Optional ByVal Tooltip As String = "",
+                   Optional ByVal StandardIconName As String = Nothing,
+                   Optional ByVal LargeIconName As String = Nothing,
+                   Optional ByVal ButtonDisplayType As ButtonDisplayEnum = ButtonDisplayEnum.kAlwaysDisplayText)
+        MyBase.New(DisplayName, InternalName, CommandType, ClientId, Description, Tooltip,
+                   StandardIconName, LargeIconName, ButtonDisplayType)
+
+        ' The Cancel entry of the selection context menu
+        m_CancelCmd = StandardAddInServer.InventorApplication.CommandManager.ControlDefinitions.AddButtonDefinition(
+            "Cancel", InternalName & ":Cancel", CommandTypesEnum.kQueryOnlyCmdType, ClientId)
+        AddHandler m_CancelCmd.OnExecute, AddressOf OnCancelSelection
+    End Sub
 
 #Region "Properties"
     'Property to get and set the status bar text
@@ -117,7 +136,37 @@ Partial Friend MustInherit Class SelectOccurrenceButton
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Stops and drops the selection interaction and lets go of the context menu.
+    ''' </summary>
+    Protected Overrides Sub StopCommand()
+        If m_Interaction IsNot Nothing Then
+            m_Interaction.Stop()
+            m_Interaction = Nothing
+        End If
+        If m_UserInputEvents IsNot Nothing Then
+            RemoveHandler m_UserInputEvents.OnContextMenu, AddressOf OnContextMenu
+            m_UserInputEvents = Nothing
+        End If
+        MyBase.StopCommand()
+    End Sub
+
 #Region "Selection Processing"
+    ''' <summary>
+    ''' Waits for the user to pick an occurrence; ObjectSelected receives the pick.
+    ''' </summary>
+    Protected Sub StartSelection()
+        m_Interaction = New Interaction
+        m_Interaction.EnableSelection(Interaction.SelectionType.SelCompOccurrence, StatusBarMessage)
+        m_UserInputEvents = StandardAddInServer.InventorApplication.CommandManager.UserInputEvents
+        AddHandler m_UserInputEvents.OnContextMenu, AddressOf OnContextMenu
+        m_Interaction.Start()
+    End Sub
+
+    Private Sub InteractionTerminated() Handles m_Interaction.InteractionTerminated
+        StopCommand()
+    End Sub
+
     ''' <summary>
     ''' Returns the first item of the active document's select set when it is an occurrence or an
     ''' occurrence proxy, else Nothing. The caller must have confirmed that the active document is

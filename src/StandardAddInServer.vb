@@ -34,6 +34,53 @@ Partial Public Class StandardAddInServer
         MyBase.New()
     End Sub
 
+    'This prefix, followed by a command's name, makes the internal names of the toolbar and the buttons.
+    Private Const InternalNamePrefix As String = "Autodesk:AssemblyTools:"
+
+    'Inventor calls this method when it loads the AddIn.
+    Public Sub Activate(ByVal addInSiteObject As Inventor.ApplicationAddInSite, ByVal firstTime As Boolean) Implements Inventor.ApplicationAddInServer.Activate
+        m_InventorApplication = addInSiteObject.Application
+
+        Dim ClientId As String = GetType(StandardAddInServer).GUID.ToString("B")
+        m_RenameBrowserNodesButton = New RenameBrowserNodesButton("Rename Browser Nodes", InternalNamePrefix & "RenameBrowserNodes", CommandTypesEnum.kShapeEditCmdType, ClientId)
+        m_AddPartButton = New CreateComponentButton("Add Part", InternalNamePrefix & "AddPart", CommandTypesEnum.kShapeEditCmdType, ClientId, DocumentTypeEnum.kPartDocumentObject)
+        m_AddAssemblyButton = New CreateComponentButton("Add Assembly", InternalNamePrefix & "AddAssembly", CommandTypesEnum.kShapeEditCmdType, ClientId, DocumentTypeEnum.kAssemblyDocumentObject)
+        m_SaveAndReplaceComponentButton = New SaveAndReplaceComponentButton("Save And Replace Component", InternalNamePrefix & "SaveAndReplaceComponent", CommandTypesEnum.kShapeEditCmdType, ClientId)
+        m_GroundAndRootComponentButton = New GroundAndRootComponentButton("Ground And Root Component", InternalNamePrefix & "GroundAndRootComponent", CommandTypesEnum.kShapeEditCmdType, ClientId)
+        m_DeriveComponentButton = New DeriveComponentButton("Derive Component", InternalNamePrefix & "DeriveComponent", CommandTypesEnum.kShapeEditCmdType, ClientId)
+        m_PlaceAtCompOriginButton = New PlaceAtComponentOriginButton("Place At Component Origin", InternalNamePrefix & "PlaceAtComponentOrigin", CommandTypesEnum.kShapeEditCmdType, ClientId)
+        m_AlphaSortComponentsButton = New AlphaSortComponentsButton("Alpha Sort Components", InternalNamePrefix & "AlphaSortComponents", CommandTypesEnum.kShapeEditCmdType, ClientId)
+        m_DOFAnalysisButton = New DOFAnalysisButton("DOF Analysis", InternalNamePrefix & "DOFAnalysis", CommandTypesEnum.kQueryOnlyCmdType, ClientId)
+
+        m_UserInterfaceEvents = m_InventorApplication.UserInterfaceManager.UserInterfaceEvents
+        AddHandler m_UserInterfaceEvents.OnResetCommandBars, AddressOf UserInterfaceEvents_OnResetCommandBars
+        AddHandler m_UserInterfaceEvents.OnResetEnvironments, AddressOf UserInterfaceEvents_OnResetEnvironments
+
+        If firstTime Then
+            'The handlers fill the new toolbar and put it into the assembly environment.
+            m_InventorApplication.UserInterfaceManager.CommandBars.Add("Assembly Tools", InternalNamePrefix & "AssemblyToolsToolbar", ClientId)
+            UserInterfaceEvents_OnResetCommandBars(m_InventorApplication.UserInterfaceManager.CommandBars, Nothing)
+            UserInterfaceEvents_OnResetEnvironments(m_InventorApplication.UserInterfaceManager.Environments, Nothing)
+        End If
+    End Sub
+
+    'Inventor calls this method when the AddIn is unloaded.
+    Public Sub Deactivate() Implements Inventor.ApplicationAddInServer.Deactivate
+        RemoveHandler m_UserInterfaceEvents.OnResetCommandBars, AddressOf UserInterfaceEvents_OnResetCommandBars
+        RemoveHandler m_UserInterfaceEvents.OnResetEnvironments, AddressOf UserInterfaceEvents_OnResetEnvironments
+        m_UserInterfaceEvents = Nothing
+        m_RenameBrowserNodesButton = Nothing
+        m_AddPartButton = Nothing
+        m_AddAssemblyButton = Nothing
+        m_SaveAndReplaceComponentButton = Nothing
+        m_GroundAndRootComponentButton = Nothing
+        m_DeriveComponentButton = Nothing
+        m_PlaceAtCompOriginButton = Nothing
+        m_AlphaSortComponentsButton = Nothing
+        m_DOFAnalysisButton = Nothing
+        m_InventorApplication = Nothing
+    End Sub
+
     'Inventor will call this method to get access to the Automation interface for this
     'Inventor Application AddIn.
     Public ReadOnly Property Automation() As Object Implements Inventor.ApplicationAddInServer.Automation
