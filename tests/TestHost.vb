@@ -17,6 +17,9 @@ Friend Class TestHost
     Public ReadOnly Answered As New List(Of String)
 
     Public Sub New()
+        For Each Left As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
+            Left.Dispose()
+        Next
         Directory.CreateDirectory(Folder)
         For Each Sample As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "samples"))
             File.Copy(Sample, Path.Combine(Folder, Path.GetFileName(Sample)))
@@ -89,7 +92,9 @@ Friend Class TestHost
                 Answered.Add(Modal.Text & "|" & If(FileBox Is Nothing, "", FileBox.Text))
                 If Parts.Length > 1 Then FileBox.Text = Path.Combine(Folder, Parts(1))
                 If Pending.Count = 0 Then Clock.Stop()
-                All(Modal).OfType(Of System.Windows.Forms.Button).First(Function(B) B.Text = Parts(0)).PerformClick()
+                ' Pressed once this tick is over, so that a window it opens is answered by the next tick
+                Dim Pressed As System.Windows.Forms.Button = All(Modal).OfType(Of System.Windows.Forms.Button).First(Function(B) B.Text = Parts(0))
+                Modal.BeginInvoke(New MethodInvoker(AddressOf Pressed.PerformClick))
             End Sub
         Clock.Start()
     End Sub
