@@ -37,7 +37,7 @@ Partial Public Class StandardAddInServer
     'This prefix, followed by a command's name, makes the internal names of the toolbar and the buttons.
     Private Const InternalNamePrefix As String = "Autodesk:AssemblyTools:"
 
-    'Inventor calls this method when it loads the AddIn.
+    'The host calls this method when it loads the AddIn.
     Public Sub Activate(ByVal addInSiteObject As Inventor.ApplicationAddInSite, ByVal firstTime As Boolean) Implements Inventor.ApplicationAddInServer.Activate
         m_InventorApplication = addInSiteObject.Application
 
@@ -64,7 +64,7 @@ Partial Public Class StandardAddInServer
         End If
     End Sub
 
-    'Inventor calls this method when the AddIn is unloaded.
+    'The host calls this method when it unloads the AddIn.
     Public Sub Deactivate() Implements Inventor.ApplicationAddInServer.Deactivate
         RemoveHandler m_UserInterfaceEvents.OnResetCommandBars, AddressOf UserInterfaceEvents_OnResetCommandBars
         RemoveHandler m_UserInterfaceEvents.OnResetEnvironments, AddressOf UserInterfaceEvents_OnResetEnvironments

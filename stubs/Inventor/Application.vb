@@ -244,8 +244,6 @@ Public Class CommandManager
 End Class
 
 Public Class ControlDefinitions
-    Inherits ObjectsEnumerator
-
     Public Function AddButtonDefinition(ByVal DisplayName As String, ByVal InternalName As String,
                                         ByVal Classification As CommandTypesEnum,
                                         Optional ByVal ClientId As String = "",
@@ -254,15 +252,13 @@ Public Class ControlDefinitions
                                         Optional ByVal StandardIcon As Object = Nothing,
                                         Optional ByVal LargeIcon As Object = Nothing,
                                         Optional ByVal ButtonDisplay As ButtonDisplayEnum = ButtonDisplayEnum.kAlwaysDisplayText) As ButtonDefinition
-        AddButtonDefinition = New ButtonDefinition With {.DisplayName = DisplayName, .InternalName = InternalName}
-        Items.Add(AddButtonDefinition)
+        Return New ButtonDefinition With {.DisplayName = DisplayName}
     End Function
 End Class
 
 Public Class ButtonDefinition
     Public Event OnExecute(ByVal Context As NameValueMap)
     Public Property DisplayName As String
-    Public Property InternalName As String
     Public Property Pressed As Boolean
 
     ' Host action: the user clicks the button.

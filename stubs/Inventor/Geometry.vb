@@ -52,7 +52,7 @@ Public Class Matrix
         Dim Cos As Double = Math.Cos(Angle), Sin As Double = Math.Sin(Angle)
         For Row As Integer = 0 To 2
             For Col As Integer = 0 To 2
-                ' Rodrigues: cos I + sin [K]x + (1 - cos) K Kt; [K]x(Row, Col) is -e(Row, Col, k) K(k).
+                ' Rodrigues: cos I + sin [K]x + (1 - cos) K Kt, [K]x being K's cross-product matrix.
                 Dim Cross As Double = 0
                 If Row <> Col Then Cross = K(3 - Row - Col) * If((Col - Row + 3) Mod 3 = 1, -1, 1)
                 m_Cells(Row, Col) = If(Row = Col, Cos, 0) + Sin * Cross + (1 - Cos) * K(Row) * K(Col)
