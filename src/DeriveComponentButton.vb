@@ -97,13 +97,13 @@ Class DeriveComponentButton
                     CType(11269, UnitsTypeEnum), _
                     CType(11268, UnitsTypeEnum), _
                     CType(11270, UnitsTypeEnum)
-                    MeasurementSystem = SystemOfMeasureEnum.kEnglishSystemOfMeasure
+                    MeasurementSystem = SystemOfMeasureEnum.kMetricSystemOfMeasure
                 Case CType(11324, UnitsTypeEnum), _
                     CType(11272, UnitsTypeEnum), _
                     CType(11273, UnitsTypeEnum), _
                     CType(11274, UnitsTypeEnum), _
                     CType(11275, UnitsTypeEnum)
-                    MeasurementSystem = SystemOfMeasureEnum.kMetricSystemOfMeasure
+                    MeasurementSystem = SystemOfMeasureEnum.kEnglishSystemOfMeasure
                 Case CType(11323, UnitsTypeEnum)
                     MeasurementSystem = SystemOfMeasureEnum.kDefaultSystemOfMeasure
             End Select

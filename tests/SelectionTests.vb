@@ -43,7 +43,7 @@ Public Class SelectionTests
         Assert.Equal(Path.Combine(Host.Folder, "Derived.ipt"), Derived.FullFileName)
         Assert.Equal(ViewOrientationTypeEnum.kIsoTopRightViewOrientation, CType(Derived.Views(1), View).Camera.ViewOrientationType)
         Dim Lines() As String = File.ReadAllLines(Derived.FullFileName)
-        For Each Expected As String In {"LengthUnits=11268", "AngleDisplayPrecision=2", "DerivedFrom=" & Path.Combine(Host.Folder, "Sub.iam"),
+        For Each Expected As String In {"LengthUnits=11268", "Template=Metric.ipt", "AngleDisplayPrecision=2", "DerivedFrom=" & Path.Combine(Host.Folder, "Sub.iam"),
                                         "ActiveDesignViewRepresentation=View1", "ActivePositionalRepresentation=Position1"}
             Assert.Contains(Expected, Lines)
         Next

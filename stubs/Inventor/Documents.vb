@@ -26,6 +26,7 @@ Public Class Documents
 
     Public Function Add(ByVal DocumentType As DocumentTypeEnum, ByVal TemplateFileName As String, ByVal CreateVisible As Boolean) As Document
         Add = NewDocument(DocumentType, "")
+        Add.Value("Template") = TemplateFileName
         Select Case Path.GetFileNameWithoutExtension(TemplateFileName)
             Case "English"
                 Add.UnitsOfMeasure.LengthUnits = UnitsTypeEnum.kInchLengthUnits

@@ -39,10 +39,10 @@ Public Enum SystemOfMeasureEnum
     kMetricSystemOfMeasure
 End Enum
 
-' 11268 to 11271 are English lengths, 11272 to 11275 and 11324 metric ones, 11323 the default.
+' 11268 to 11271 are metric lengths, 11272 to 11275 and 11324 English ones, 11323 the default.
 Public Enum UnitsTypeEnum
-    kInchLengthUnits = 11268
-    kMillimeterLengthUnits = 11272
+    kMillimeterLengthUnits = 11269
+    kInchLengthUnits = 11272
     kDefaultDisplayLengthUnits = 11323
 End Enum
 
