@@ -40,11 +40,12 @@ Class DOFAnalysisButton
     ' Override of Button Definition_OnExecute
     Protected Overrides Sub ButtonDefinition_OnExecute(ByVal Context As Inventor.NameValueMap)
         Try
-            ' A second press closes the running form before a fresh one opens.
+            ' A second press closes the running form.
             If m_CommandIsRunning Then
                 StopCommand()
+            Else
+                StartCommand()
             End If
-            StartCommand()
         Catch
 
         End Try

@@ -36,12 +36,12 @@ Class RenameBrowserNodesButton
     ' Override of Button Definition_OnExecute
     Protected Overrides Sub ButtonDefinition_OnExecute(ByVal Context As Inventor.NameValueMap)
         Try
-            ' A second press stops the running command, closing its form, before a fresh one
-            ' starts.
+            ' A second press stops the running command, closing its form.
             If m_CommandIsRunning Then
                 StopCommand()
+            Else
+                StartCommand()
             End If
-            StartCommand()
         Catch
 
         End Try

@@ -48,10 +48,10 @@ Partial Friend MustInherit Class SelectOccurrenceButton
             'If the command is in progress and the user pressed the button again, stop it now (Toggle)
             If m_CommandIsRunning Then
                 StopCommand()
+            Else
+                'Start the command
+                StartCommand()
             End If
-
-            'Start the command
-            StartCommand()
 
         Catch
         End Try

@@ -21,6 +21,10 @@ Public Class DOFAnalysisTests
 
         Form.Close()
         Assert.False(Host.Button("DOF Analysis").Pressed)
+        Host.Click("DOF Analysis")
+        Host.Click("DOF Analysis")
+        Assert.Null(TestHost.OpenForm("DOFAnalysisForm"))
+        Assert.False(Host.Button("DOF Analysis").Pressed)
     End Sub
 
 End Class

@@ -31,7 +31,7 @@ Public Class RenameTests
         Assert.Equal({"Sub:1", "Plate:1", "Bracket:1"}, Host.Names())
         Assert.Contains("Occurrence=Pin.ipt|Pin:1|False|1,0,0,0,0,1,0,0,0,0,1,0,0,0,0,1", Host.Saved("Sub.iam"))
 
-        ' Close ends the command and keeps the position; pressing again while open ends and restarts.
+        ' Close ends the command and keeps the position; pressing again while open ends it too.
         Form.Location = New Point(150, 300)
         TestHost.Find(Of Windows.Forms.Button)(Form, "cmdClose").PerformClick()
         Assert.False(Host.Button("Rename Browser Nodes").Pressed)
@@ -40,8 +40,8 @@ Public Class RenameTests
         Assert.Equal(New Point(150, 300), Form.Location)
         Host.Click("Rename Browser Nodes")
         Assert.True(Form.IsDisposed)
-        Assert.True(Host.Button("Rename Browser Nodes").Pressed)
-        TestHost.OpenForm("BrowserTypeForm").Close()
+        Assert.False(Host.Button("Rename Browser Nodes").Pressed)
+        Assert.Null(TestHost.OpenForm("BrowserTypeForm"))
     End Sub
 
     <Fact>

@@ -66,9 +66,13 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
-    Public Sub SelectionEndsFromTheContextMenuAndAPickOutsideTheEditedAssemblyOffersRetry()
+    Public Sub SelectionEndsOnASecondPressAndFromTheContextMenuAndAPickOutsideTheEditedAssemblyOffersRetry()
         Dim Host As New TestHost
         Dim Button As ButtonDefinition = Host.Button("Ground And Root Component")
+        Host.Click("Ground And Root Component")
+        Host.Click("Ground And Root Component")
+        Assert.Equal("", Host.App.CommandManager.ActiveCommand)
+        Assert.False(Button.Pressed)
         Host.Click("Ground And Root Component")
         Assert.Equal("InteractionEvents", Host.App.CommandManager.ActiveCommand)
         Dim Menu As CommandBar = Host.App.CommandManager.UserInputEvents.ContextMenu()
