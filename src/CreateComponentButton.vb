@@ -37,6 +37,8 @@ Class CreateComponentButton
     '======================================================================================
     ' Implementor for path to Execute Command
     Protected Overrides Sub ExecuteCommand()
+        Dim Tx As Transaction = Nothing
+        Dim NewDoc As Document = Nothing
         Try
 
             ' Set Inventor Objects
@@ -86,9 +88,9 @@ Class CreateComponentButton
 
             ' Create the document from the template and place it at the origin
             Dim ParentAssembly As AssemblyDocument = InvApp.ActiveEditObject
-            Dim Tx As Transaction = InvApp.TransactionManager.StartTransaction(
+            Tx = InvApp.TransactionManager.StartTransaction(
                 CType(ParentAssembly, _Document), "Create Component")
-            Dim NewDoc As Document = InvApp.Documents.Add(m_DocumentType,
+            NewDoc = InvApp.Documents.Add(m_DocumentType,
                 InvApp.FileManager.GetTemplateFile(m_DocumentType), False)
             NewDoc.SaveAs(NewDocPath, False)
             Dim NewCompOccur As ComponentOccurrence = ParentAssembly.ComponentDefinition.
@@ -98,6 +100,9 @@ Class CreateComponentButton
             InvApp.StatusBarText = "Component " & NewCompOccur.Name & " has been created."
 
         Catch
+            ' The new document is closed and the transaction aborted before the failure is shown
+            If NewDoc IsNot Nothing Then NewDoc.Close(True)
+            If Tx IsNot Nothing Then Tx.Abort()
             MessageBox.Show("Unable to create component", "Assembly Tools",
                 MessageBoxButtons.OK, MessageBoxIcon.Warning)
             StandardAddInServer.InventorApplication.StatusBarText = "Unable to create component"

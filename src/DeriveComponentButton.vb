@@ -34,7 +34,9 @@ Class DeriveComponentButton
     Protected Overrides Sub ExecuteCommand()
 
         ' Any exception below lands in the single warning at the end, which shows no detail of
-        ' what failed.
+        ' what failed, after the half-built part is closed and the transaction aborted.
+        Dim Trans As Inventor.Transaction = Nothing
+        Dim PartDoc As PartDocument = Nothing
         Try
             ' Get reference to Inventor application
             Dim oInvApp As Inventor.Application = StandardAddInServer.InventorApplication
@@ -82,7 +84,7 @@ Class DeriveComponentButton
             Dim oAsmDoc As AssemblyDocument = oInvApp.ActiveEditObject
 
             ' Start transaction to cancel everything back if we encounter an error
-            Dim Trans As Inventor.Transaction = oInvApp.TransactionManager.StartTransaction(oAsmDoc, "Derive Component")
+            Trans = oInvApp.TransactionManager.StartTransaction(oAsmDoc, "Derive Component")
 
             ' Get document to be derived from
             Dim oSourceDoc As Document = m_SelectedOccurrence.Definition.Document
@@ -110,7 +112,7 @@ Class DeriveComponentButton
 
             Dim TemplateName As String = oInvApp.FileManager.GetTemplateFile(DocumentTypeEnum.kPartDocumentObject, MeasurementSystem)
             ' True opens the new part visibly, which the view change below relies on.
-            Dim PartDoc As PartDocument = oInvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, TemplateName, True)
+            PartDoc = oInvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, TemplateName, True)
 
             ' Set unit of measures based on derived part
             With PartDoc.UnitsOfMeasure
@@ -170,6 +172,8 @@ Class DeriveComponentButton
             Trans.End()
 
         Catch
+            If PartDoc IsNot Nothing Then PartDoc.Close(True)
+            If Trans IsNot Nothing Then Trans.Abort()
             MessageBox.Show("Unable to derive component", "Assembly Tools", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             StandardAddInServer.InventorApplication.StatusBarText = "Unable to derive component"
         End Try

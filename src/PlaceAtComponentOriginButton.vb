@@ -37,8 +37,10 @@ Class PlaceAtComponentOriginButton
     '======================================================================================
     ' Implementor for path to Execute Command
     Protected Overrides Sub ExecuteCommand()
-        ' Declared outside the Try so the Catch can delete a half-placed occurrence.
+        ' Declared outside the Try so the Catch can delete a half-placed occurrence and abort the
+        ' transaction.
         Dim NewCompOccur As ComponentOccurrence = Nothing
+        Dim Tx As Transaction = Nothing
         Try
             ' Set Inventor Objects
             Dim InvApp As Inventor.Application = StandardAddInServer.InventorApplication
@@ -62,7 +64,7 @@ Class PlaceAtComponentOriginButton
             Dim ParentAssembly As AssemblyDocument = InvApp.ActiveEditObject
             ' Groups the placement and the three constraints into one undo step named "Place at
             ' Component Origin".
-            Dim Tx As Transaction = InvApp.TransactionManager.StartTransaction(
+            Tx = InvApp.TransactionManager.StartTransaction(
                 CType(ParentAssembly, _Document),
                 "Place at Component Origin")
             Dim TG As TransientGeometry = InvApp.TransientGeometry
@@ -81,11 +83,12 @@ Class PlaceAtComponentOriginButton
 
         Catch
             ' On any failure the new occurrence is deleted and the active document updated, so no
-            ' unconstrained copy is left. The error is then rethrown.
+            ' unconstrained copy is left, and the transaction is aborted. The error is then rethrown.
             If Not NewCompOccur Is Nothing Then
                 NewCompOccur.Delete()
                 CType(StandardAddInServer.InventorApplication.ActiveDocument, Document).Update()
             End If
+            If Not Tx Is Nothing Then Tx.Abort()
             Throw
         End Try
     End Sub

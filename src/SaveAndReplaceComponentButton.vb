@@ -28,6 +28,7 @@ Class SaveAndReplaceComponentButton
     '======================================================================================
     ' Implementor for path to Execute Command
     Protected Overrides Sub ExecuteCommand()
+        Dim Tx As Transaction = Nothing
         Try
 
             ' Set Inventor Objects
@@ -93,7 +94,7 @@ Class SaveAndReplaceComponentButton
                             ' Create assembly
                             Dim ParentAssembly As AssemblyDocument =
                                     InvApp.ActiveEditObject
-                            Dim Tx As Transaction =
+                            Tx =
                                     InvApp.TransactionManager.StartTransaction(
                                         CType(ParentAssembly, _Document),
                                         "Save And Replace Component")
@@ -128,7 +129,9 @@ Class SaveAndReplaceComponentButton
             End If
 
         Catch
-            ' Every failure is reported both in a message box and on the status bar.
+            ' Every failure aborts the transaction and is reported both in a message box and on the
+            ' status bar.
+            If Tx IsNot Nothing Then Tx.Abort()
             MessageBox.Show("Unable to save and replace component", "Assembly Tools",
                 MessageBoxButtons.OK, MessageBoxIcon.Warning)
             StandardAddInServer.InventorApplication.StatusBarText = "Unable to save and replace component"

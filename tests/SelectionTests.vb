@@ -50,6 +50,26 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
+    Public Sub ALockedFileEndsEachCommandThatWritesOrPlacesItWithItsTransactionAbortedAndTheAssemblyAsItWas()
+        Dim Host As New TestHost
+        Dim Locked As String = Path.Combine(Host.Folder, "Locked.ipt")
+        File.WriteAllText(Locked, "")
+        Dim Lines() As String = Host.Saved("Top.iam")
+        Using Lock As New FileStream(Locked, FileMode.Open, FileAccess.Read, FileShare.None)
+            For Each Command As String In {"Save And Replace Component", "Derive Component", "Add Part", "Place At Component Origin"}
+                Host.Top.SelectSet.Clear()
+                Host.Top.SelectSet.Select(Host.Occurrence("plate:1"))
+                If Command.StartsWith("Place") Then Host.Answer("Open|Locked.ipt", "OK") Else Host.Answer("Save|Locked.ipt", "OK", "OK")
+                Host.Click(Command)
+                Assert.Null(Host.App.TransactionManager.CurrentTransaction)
+                Assert.Same(Host.Top, Host.App.ActiveDocument)
+            Next
+        End Using
+        Assert.Equal(11, Host.Answered.Count)
+        Assert.Equal(Lines, Host.Saved("Top.iam"))
+    End Sub
+
+    <Fact>
     Public Sub PlaceAtComponentOriginFlushesThePlacedFilePlaneForPlaneAndCancelLeavesTheAssembly()
         Dim Host As New TestHost
         Host.Top.SelectSet.Select(Host.Occurrence("Bracket:1"))

@@ -79,15 +79,25 @@ Public Class ObjectsEnumerator
     End Function
 End Class
 
+' The stand-in keeps no undo history: a transaction is open until it ends or is aborted.
 Public Class TransactionManager
+    Public Property CurrentTransaction As Transaction
+
     Public Function StartTransaction(ByVal Document As _Document, ByVal DisplayName As String) As Transaction
-        Return New Transaction
+        CurrentTransaction = New Transaction With {.Manager = Me}
+        Return CurrentTransaction
     End Function
 End Class
 
-' The stand-in keeps no undo history: a transaction only ends.
 Public Class Transaction
+    Friend Manager As TransactionManager
+
     Public Sub [End]()
+        Manager.CurrentTransaction = Nothing
+    End Sub
+
+    Public Sub Abort()
+        Manager.CurrentTransaction = Nothing
     End Sub
 End Class
 

@@ -8,7 +8,7 @@ Imports System.IO
 Public Class Documents
     Implements IEnumerable
     Private ReadOnly m_Application As Application
-    Private ReadOnly m_Documents As New List(Of Document)
+    Friend ReadOnly m_Documents As New List(Of Document)
 
     Friend Sub New(ByVal Application As Application)
         m_Application = Application
@@ -72,6 +72,7 @@ Public MustInherit Class Document
     Implements _Document
     Friend ReadOnly Application As Application
     Private ReadOnly m_Data As New Dictionary(Of String, String)
+    Private m_ActivatedFrom As Document
     Public ReadOnly Property FullFileName As String
     Public ReadOnly Property ComponentDefinition As ComponentDefinition
     Public ReadOnly Property PropertySets As New PropertySets(Me)
@@ -143,7 +144,15 @@ Public MustInherit Class Document
     End Sub
 
     Public Sub Activate()
+        If Application.m_ActiveDocument IsNot Me Then m_ActivatedFrom = Application.m_ActiveDocument
         Application.m_ActiveDocument = Me
+    End Sub
+
+    ' Closing the active document activates again the one that was active before it.
+    Public Sub Close(Optional ByVal SkipSave As Boolean = False)
+        If Not SkipSave Then Save()
+        Application.Documents.m_Documents.Remove(Me)
+        If Application.m_ActiveDocument Is Me Then Application.m_ActiveDocument = m_ActivatedFrom
     End Sub
 
     ' Nothing is computed from the model, so there is nothing to update.
