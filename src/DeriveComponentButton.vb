@@ -16,7 +16,7 @@ Class DeriveComponentButton
                    Optional ByVal Tooltip As String = "", _
                    Optional ByVal StandardIconName As String = Nothing, _
                    Optional ByVal LargeIconName As String = Nothing, _
-                   Optional ByVal ButtonDisplayType As ButtonDisplayEnum = CType(43011, ButtonDisplayEnum))
+                   Optional ByVal ButtonDisplayType As ButtonDisplayEnum = ButtonDisplayEnum.kAlwaysDisplayText)
 
         ' Call base class constructor
         MyBase.New(DisplayName, InternalName, CommandType, ClientId, Description, Tooltip, StandardIconName, LargeIconName, ButtonDisplayType)
@@ -96,17 +96,17 @@ Class DeriveComponentButton
             ' matching no case leaves MeasurementSystem at the enum's default value.
             Select Case oSourceUnits.LengthUnits
                 Case CType(11271, UnitsTypeEnum), _
-                    CType(11269, UnitsTypeEnum), _
+                    UnitsTypeEnum.kMillimeterLengthUnits, _
                     CType(11268, UnitsTypeEnum), _
                     CType(11270, UnitsTypeEnum)
                     MeasurementSystem = SystemOfMeasureEnum.kMetricSystemOfMeasure
                 Case CType(11324, UnitsTypeEnum), _
-                    CType(11272, UnitsTypeEnum), _
+                    UnitsTypeEnum.kInchLengthUnits, _
                     CType(11273, UnitsTypeEnum), _
                     CType(11274, UnitsTypeEnum), _
                     CType(11275, UnitsTypeEnum)
                     MeasurementSystem = SystemOfMeasureEnum.kEnglishSystemOfMeasure
-                Case CType(11323, UnitsTypeEnum)
+                Case UnitsTypeEnum.kDefaultDisplayLengthUnits
                     MeasurementSystem = SystemOfMeasureEnum.kDefaultSystemOfMeasure
             End Select
 
