@@ -45,7 +45,7 @@ Class AlphaSortComponentsButton
 
             Dim AssemblyDoc As AssemblyDocument = InvApp.ActiveEditObject
             Dim Tx As Transaction = InvApp.TransactionManager.StartTransaction(
-                CType(AssemblyDoc, _Document), "Alpha Sort Components")
+                AssemblyDoc, "Alpha Sort Components")
 
             ' Sort the names, case ignored, then put each occurrence after the one before it
             Dim Occurrences As New List(Of ComponentOccurrence)

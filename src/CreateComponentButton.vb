@@ -89,7 +89,7 @@ Class CreateComponentButton
             ' Create the document from the template and place it at the origin
             Dim ParentAssembly As AssemblyDocument = InvApp.ActiveEditObject
             Tx = InvApp.TransactionManager.StartTransaction(
-                CType(ParentAssembly, _Document), "Create Component")
+                ParentAssembly, "Create Component")
             NewDoc = InvApp.Documents.Add(m_DocumentType,
                 InvApp.FileManager.GetTemplateFile(m_DocumentType), False)
             NewDoc.SaveAs(NewDocPath, False)

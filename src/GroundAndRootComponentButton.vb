@@ -36,7 +36,7 @@ Class GroundAndRootComponentButton
             Dim InvApp As Inventor.Application = StandardAddInServer.InventorApplication
             Dim ParentAssembly As AssemblyDocument = InvApp.ActiveEditObject
             Dim Tx As Transaction = InvApp.TransactionManager.StartTransaction(
-                CType(ParentAssembly, _Document), "Ground And Root Component")
+                ParentAssembly, "Ground And Root Component")
 
             ' Origin at the assembly's origin, grounded
             m_SelectedOccurrence.Transformation = InvApp.TransientGeometry.CreateMatrix

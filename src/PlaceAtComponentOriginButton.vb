@@ -65,7 +65,7 @@ Class PlaceAtComponentOriginButton
             ' Groups the placement and the three constraints into one undo step named "Place at
             ' Component Origin".
             Tx = InvApp.TransactionManager.StartTransaction(
-                CType(ParentAssembly, _Document),
+                ParentAssembly,
                 "Place at Component Origin")
             Dim TG As TransientGeometry = InvApp.TransientGeometry
             ' CreateMatrix gives an identity matrix, so the occurrence first lands at the parent
@@ -86,7 +86,7 @@ Class PlaceAtComponentOriginButton
             ' unconstrained copy is left, and the transaction is aborted. The error is then rethrown.
             If Not NewCompOccur Is Nothing Then
                 NewCompOccur.Delete()
-                CType(StandardAddInServer.InventorApplication.ActiveDocument, Document).Update()
+                StandardAddInServer.InventorApplication.ActiveDocument.Update()
             End If
             If Not Tx Is Nothing Then Tx.Abort()
             Throw

@@ -106,7 +106,7 @@ Class RenameBrowserNodesButton
                 Dim AssemblyDoc As AssemblyDocument = InvApp.ActiveEditObject
                 ' The whole recursive rename is one undo step.
                 Dim Tx As Transaction = InvApp.TransactionManager.StartTransaction(
-                    CType(AssemblyDoc, _Document), "Rename Browser Nodes")
+                    AssemblyDoc, "Rename Browser Nodes")
                 RenameOccurrences(AssemblyDoc.ComponentDefinition.Occurrences)
                 Tx.End()
 

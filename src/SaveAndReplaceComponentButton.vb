@@ -96,7 +96,7 @@ Class SaveAndReplaceComponentButton
                                     InvApp.ActiveEditObject
                             Tx =
                                     InvApp.TransactionManager.StartTransaction(
-                                        CType(ParentAssembly, _Document),
+                                        ParentAssembly,
                                         "Save And Replace Component")
 
                             ' save the document and replace the occurence

@@ -83,7 +83,7 @@ End Class
 Public Class TransactionManager
     Public Property CurrentTransaction As Transaction
 
-    Public Function StartTransaction(ByVal Document As _Document, ByVal DisplayName As String) As Transaction
+    Public Function StartTransaction(ByVal Document As Document, ByVal DisplayName As String) As Transaction
         CurrentTransaction = New Transaction With {.Manager = Me}
         Return CurrentTransaction
     End Function

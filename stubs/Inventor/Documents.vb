@@ -61,15 +61,11 @@ Public Class Documents
     End Function
 End Class
 
-Public Interface _Document
-End Interface
-
 Public Class DocumentsEnumerator
     Inherits ObjectsEnumerator
 End Class
 
 Public MustInherit Class Document
-    Implements _Document
     Friend ReadOnly Application As Application
     Private ReadOnly m_Data As New Dictionary(Of String, String)
     Private m_ActivatedFrom As Document
