@@ -134,8 +134,7 @@ Class DeriveComponentButton
                 ' The uniform scale definition takes the source file's full path and is then
                 ' passed to Add.
                 oUScaleDef = PartDoc.ComponentDefinition.ReferenceComponents.DerivedPartComponents.CreateUniformScaleDef(oSourceDoc.FullFileName)
-                Dim oDerivedPartCompDef As DerivedPartComponent
-                oDerivedPartCompDef = PartDoc.ComponentDefinition.ReferenceComponents.DerivedPartComponents.Add(oUScaleDef)
+                PartDoc.ComponentDefinition.ReferenceComponents.DerivedPartComponents.Add(oUScaleDef)
             ElseIf oSourceDoc.DocumentType = DocumentTypeEnum.kAssemblyDocumentObject Then
                 ' Get reference to active representations (have to bind to get its properties)
                 Dim oCompDef As AssemblyComponentDefinition = oSourceDoc.ComponentDefinition
@@ -152,8 +151,7 @@ Class DeriveComponentButton
                 ' derived component is built from the source's active view and positions.
                 DerivedAsmDef.ActiveDesignViewRepresentation = oActiveDVR.Name
                 DerivedAsmDef.ActivePositionalRepresentation = oActivePR.Name
-                Dim DerivedAssemblyComp As DerivedAssemblyComponent
-                DerivedAssemblyComp = PartDoc.ComponentDefinition.ReferenceComponents.DerivedAssemblyComponents.Add(DerivedAsmDef)
+                PartDoc.ComponentDefinition.ReferenceComponents.DerivedAssemblyComponents.Add(DerivedAsmDef)
             End If
 
             ' Save new part

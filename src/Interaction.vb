@@ -1,5 +1,4 @@
 Imports Inventor
-Imports System.Object
 
 Partial Friend Class Interaction
 #Region "Members"

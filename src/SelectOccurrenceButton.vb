@@ -212,10 +212,8 @@ Partial Friend MustInherit Class SelectOccurrenceButton
         Try
             'Current the command bar does not contain enough information to display a relivant context 
             'menu, so we will just add the cancel command to the root context menu
-            Dim oCommandControl As CommandControl
-
             'Root menu contains cancel only
-            oCommandControl = CmdBar.Controls.AddButton(m_CancelCmd, 1)
+            CmdBar.Controls.AddButton(m_CancelCmd, 1)
 
         Catch
         End Try

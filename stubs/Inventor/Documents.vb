@@ -559,17 +559,13 @@ Public Class DerivedPartComponents
         Return New DerivedPartUniformScaleDef With {.FullFileName = FullFileName}
     End Function
 
-    Public Function Add(ByVal DerivedPartDefinition As DerivedPartUniformScaleDef) As DerivedPartComponent
+    Public Sub Add(ByVal DerivedPartDefinition As DerivedPartUniformScaleDef)
         Definition.Document.Value("DerivedFrom") = DerivedPartDefinition.FullFileName
-        Return New DerivedPartComponent
-    End Function
+    End Sub
 End Class
 
 Public Class DerivedPartUniformScaleDef
     Public Property FullFileName As String
-End Class
-
-Public Class DerivedPartComponent
 End Class
 
 Public Class DerivedAssemblyComponents
@@ -579,23 +575,19 @@ Public Class DerivedAssemblyComponents
         Return New DerivedAssemblyDefinition With {.FullDocumentName = FullDocumentName}
     End Function
 
-    Public Function Add(ByVal DerivedAssemblyDefinition As DerivedAssemblyDefinition) As DerivedAssemblyComponent
+    Public Sub Add(ByVal DerivedAssemblyDefinition As DerivedAssemblyDefinition)
         With Definition.Document
             .Value("DerivedFrom") = DerivedAssemblyDefinition.FullDocumentName
             .Value("ActiveDesignViewRepresentation") = DerivedAssemblyDefinition.ActiveDesignViewRepresentation
             .Value("ActivePositionalRepresentation") = DerivedAssemblyDefinition.ActivePositionalRepresentation
         End With
-        Return New DerivedAssemblyComponent
-    End Function
+    End Sub
 End Class
 
 Public Class DerivedAssemblyDefinition
     Public Property FullDocumentName As String
     Public Property ActiveDesignViewRepresentation As String
     Public Property ActivePositionalRepresentation As String
-End Class
-
-Public Class DerivedAssemblyComponent
 End Class
 
 ' An assembly's active representations are named by its keys ActiveDesignViewRepresentation and
