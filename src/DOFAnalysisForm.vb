@@ -12,7 +12,7 @@ Friend Class DOFAnalysisForm
     Public Event DOFAnalysisFinished()
     Public Event DOFAnalysisRefresh()
 
-    Private Sub DOFAnalysisForm__Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub DOFAnalysisForm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Populate()
     End Sub
 
